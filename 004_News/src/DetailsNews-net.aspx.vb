@@ -1,0 +1,17 @@
+Public Class DetailsNews
+    Inherits BasePage
+    Protected WithEvents Template As System.Web.UI.WebControls.PlaceHolder
+
+    Public Sub Page_Load(ByVal Sender As System.Object, ByVal E As System.EventArgs) Handles MyBase.Load
+
+        If IsNumeric(Request.Params("z")) And IsNumeric(Request.Params("n")) Then
+
+            Dim Z As New Zone(CType(Request.Params("z"), Integer))
+            Dim Template As System.Web.UI.UserControl
+            Template = LoadControl("~/Template/" & Z.Template)
+            Me.Template.Controls.Add(Template)
+
+        End If
+
+    End Sub
+End Class
