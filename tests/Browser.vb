@@ -28,7 +28,7 @@ Public Class Browser
         Return Post("cmdsubmit", "ctl00$txtusername", username, "ctl00$txtpassword", password)
     End Function
 
-    ''' <summary>The response to the request, redirects followed; Location holds the last redirect.</summary>
+    ''' <summary>Where the request was first redirected, or Nothing.</summary>
     Public Property Location As String
 
     Public Function [Get](ByVal path As String) As String
@@ -40,8 +40,8 @@ Public Class Browser
         Dim response As HttpResponseMessage = _client.SendAsync(request).Result
         Url = request.RequestUri
         Do While CInt(response.StatusCode) = 302
-            Location = response.Headers.Location.OriginalString
-            Url = New Uri(New Uri(Site), Location)
+            If Location Is Nothing Then Location = response.Headers.Location.OriginalString
+            Url = New Uri(New Uri(Site), response.Headers.Location.OriginalString)
             If Url.Host <> "localhost" Then Exit Do
             response = _client.GetAsync(Url).Result
         Loop
@@ -55,17 +55,23 @@ Public Class Browser
         For Each input As Match In Regex.Matches(Html, "<input[^>]*>")
             Dim type As String = Attribute(input.Value, "type")
             Dim name As String = Attribute(input.Value, "name")
-            If name Is Nothing Then Continue For
+            If name Is Nothing OrElse input.Value.Contains("disabled") Then Continue For
             If type = "hidden" OrElse type = "text" OrElse type = "password" OrElse (type = "checkbox" AndAlso input.Value.Contains("checked")) Then
                 values.Add(New KeyValuePair(Of String, String)(name, If(Attribute(input.Value, "value"), If(type = "checkbox", "on", ""))))
             End If
         Next
         For Each area As Match In Regex.Matches(Html, "<textarea[^>]*name=""([^""]+)""[^>]*>(.*?)</textarea>", RegexOptions.Singleline)
-            values.Add(New KeyValuePair(Of String, String)(area.Groups(1).Value, WebUtility.HtmlDecode(area.Groups(2).Value).TrimStart(CChar(vbLf))))
+            values.Add(New KeyValuePair(Of String, String)(area.Groups(1).Value, Regex.Replace(WebUtility.HtmlDecode(area.Groups(2).Value), "^\r?\n", "")))
         Next
-        For Each list As Match In Regex.Matches(Html, "<select[^>]*name=""([^""]+)""[^>]*>(.*?)</select>", RegexOptions.Singleline)
-            For Each choice As Match In Regex.Matches(list.Groups(2).Value, "<option[^>]*selected[^>]*>")
-                values.Add(New KeyValuePair(Of String, String)(list.Groups(1).Value, WebUtility.HtmlDecode(Attribute(choice.Value, "value"))))
+        For Each list As Match In Regex.Matches(Html, "(<select[^>]*name=""([^""]+)""[^>]*>)(.*?)</select>", RegexOptions.Singleline)
+            Dim tag As String = list.Groups(1).Value
+            If tag.Contains("disabled") Then Continue For
+            Dim choices As MatchCollection = Regex.Matches(list.Groups(3).Value, "<option[^>]*selected[^>]*>")
+            ' A single list with nothing chosen sends its first option.
+            If choices.Count = 0 AndAlso Not tag.Contains("multiple") Then choices = Regex.Matches(list.Groups(3).Value, "<option[^>]*>")
+            For Each choice As Match In choices
+                values.Add(New KeyValuePair(Of String, String)(list.Groups(2).Value, Attribute(choice.Value, "value")))
+                If Not tag.Contains("multiple") Then Exit For
             Next
         Next
         Return values
@@ -110,6 +116,11 @@ Public Class Browser
     Public Function Text(ByVal id As String) As String
         Dim found As Match = Regex.Match(Html, "id=""" & id & """[^>]*>(.*?)</", RegexOptions.Singleline)
         Return If(found.Success, found.Groups(1).Value, Nothing)
+    End Function
+
+    ''' <summary>The name of the grid's tick box whose tooltip is this id.</summary>
+    Public Function CheckBox(ByVal id As String) As String
+        Return Regex.Match(Html, "title=""" & id & """><input[^>]*name=""([^""]+)""").Groups(1).Value
     End Function
 
     ''' <summary>The value of the named input.</summary>
