@@ -35,6 +35,10 @@ Public Class Browser
         Return Send(New HttpRequestMessage(HttpMethod.Get, path))
     End Function
 
+    Public Function Bytes(ByVal path As String) As Byte()
+        Return _client.GetByteArrayAsync(path).Result
+    End Function
+
     Private Function Send(ByVal request As HttpRequestMessage) As String
         Location = Nothing
         Dim response As HttpResponseMessage = _client.SendAsync(request).Result
@@ -52,7 +56,7 @@ Public Class Browser
     ''' <summary>The values the form holds now: hidden and text inputs, ticked boxes, text areas and chosen options.</summary>
     Public Function FormValues() As List(Of KeyValuePair(Of String, String))
         Dim values As New List(Of KeyValuePair(Of String, String))
-        For Each input As Match In Regex.Matches(Html, "<input[^>]*>")
+        For Each input As Match In Regex.Matches(Html, "<input(?:[^>""]|""[^""]*"")*>")
             Dim type As String = Attribute(input.Value, "type")
             Dim name As String = Attribute(input.Value, "name")
             If name Is Nothing OrElse input.Value.Contains("disabled") Then Continue For

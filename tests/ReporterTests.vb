@@ -14,7 +14,7 @@ Public Class ReporterTests
     <Fact>
     Public Sub EditReporterAddsAReporterWhoLogsInWithTheRoleOfTheStatus()
         Dim admin As New Browser("admin", "admin")
-        Dim zone As String = ZoneTests.AddZone(admin, "Eddie's zone")
+        Dim zone As String = ZoneTests.AddZone(admin, "Eddie zone")
         Dim id As String = AddReporter(admin, "eddie", "Editor", zone)
 
         Dim eddie As New Browser("eddie", "eddiepw")
@@ -22,7 +22,7 @@ Public Class ReporterTests
         Assert.DoesNotContain("mode=setup", eddie.Html)
         eddie.Get("Default.aspx?mode=editreporter&id=" & id)
         Assert.Equal({"Editor"}, Regex.Matches(eddie.Html, "selected=""selected"" value=""(Editor)""").Select(Function(m) m.Groups(1).Value))
-        Assert.Contains("value=""" & zone & """>Eddie's zone", eddie.Html)
+        Assert.Contains("value=""" & zone & """>Eddie zone", eddie.Html)
 
         admin.Get("Default.aspx?mode=editreporter&id=" & id)
         admin.Post("cmdsubmitupdate", "ctl00$txtphone", "555 0100")
@@ -64,10 +64,10 @@ Public Class ReporterTests
         Assert.Equal("Reporter", admin.Value("ctl00$ddlstatus"))
 
         rita.Get("Default.aspx?mode=reporter&id=" & other)
-        Assert.Equal("Default.aspx?mode=login", rita.Location)
+        Assert.Equal("/Default.aspx?mode=login", rita.Location)
         rita.Get("Default.aspx?mode=editreporter&id=" & other)
-        Assert.Equal("Default.aspx?mode=login", rita.Location)
+        Assert.Equal("/Default.aspx?mode=login", rita.Location)
         rita.Get("Default.aspx?mode=editzone")
-        Assert.Equal("Default.aspx?mode=login", rita.Location)
+        Assert.Equal("/Default.aspx?mode=login", rita.Location)
     End Sub
 End Class

@@ -421,7 +421,7 @@ Public Class EditNews
 		If Settings.NotifyAdministrators = true Then
 	
 			Dim administrators As New ReporterCollection(False)
-			administrators = administrators.GetAllEditors
+			administrators = administrators.GetAllAdministrators
 			Dim editor As Reporter
 			
 			Dim i As Integer
