@@ -64,13 +64,15 @@ BEGIN
   SELECT z.* FROM zones z WHERE z.id = Id;
 END //
 
--- The zone, then its news for the public pages: active and current, newest first.
+-- The zone, then its news for the public pages: active and current, newest first, as many as
+-- the zone shows.
 CREATE PROCEDURE spGetZoneByIdAndZoneNews(Id INT)
 BEGIN
+  DECLARE shown INT DEFAULT (SELECT z.newsnumber FROM zones z WHERE z.id = Id);
   SELECT z.* FROM zones z WHERE z.id = Id;
   SELECT n.* FROM news n JOIN newszones nz ON nz.newsid = n.id
     WHERE nz.zoneid = Id AND n.isactive = 1 AND n.startdate <= NOW() AND n.enddate >= CURDATE()
-    ORDER BY n.startdate DESC, n.id DESC;
+    ORDER BY n.startdate DESC, n.id DESC LIMIT shown;
 END //
 
 CREATE PROCEDURE spInsertZone(Name VARCHAR(255), Description TEXT, NewsNumber INT, Template VARCHAR(255),

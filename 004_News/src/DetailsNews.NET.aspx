@@ -1,0 +1,1 @@
+DetailsNews.net.aspx
