@@ -18,11 +18,11 @@ Public Class NewsTests
         Dim sport As String = ZoneTests.AddZone(admin, "Editor sport")
         admin.Get("Default.aspx?mode=editnews")
         admin.Post("cmdsubmitsave", "ctl00$txtname", "Harbour opens", "ctl00$txtsummary", "<p>The <b>new</b> harbour</p>",
-                   "ctl00$ddlsday", "3", "ctl00$ddlsmonth", "11", "ctl00$ddlsyear", "2026", "ctl00$ddleday", "20", "ctl00$ddlemonth", "1", "ctl00$ddleyear", "2027",
+                   "ctl00$ddlsday", "3", "ctl00$ddlsmonth", "11", "ctl00$ddlsyear", CStr(Today.Year + 1), "ctl00$ddleday", "20", "ctl00$ddlemonth", "1", "ctl00$ddleyear", CStr(Today.Year + 2),
                    "ctl00$lbzones", {front, sport})
         Assert.Equal("The news item is saved.", admin.Text("ctl00_message"))
         admin.Get("Default.aspx?mode=news")
-        Assert.Matches("Harbour opens</a></td><td>03/11/2026</td><td>20/01/2027</td>", admin.Html)
+        Assert.Contains("Harbour opens</a></td><td>03/11/" & (Today.Year + 1) & "</td><td>20/01/" & (Today.Year + 2) & "</td>", admin.Html)
         Dim id As String = Regex.Match(admin.Html, "editnews&amp;id=(\d+)"">Harbour opens<").Groups(1).Value
 
         admin.Get("Default.aspx?mode=editnews&id=" & id)
