@@ -7,10 +7,6 @@ Public Class AdminMailAndLogTests
         Return Regex.Matches(browser.Html, "title=""([0-9a-f-]{36})""").Select(Function(m) m.Groups(1).Value).ToArray()
     End Function
 
-    Private Shared Function MailsTo(ByVal address As String, ByVal text As String) As String()
-        Return Browser.Mails().Split("MESSAGE FOLLOWS").Where(Function(m) m.Contains("To: <" & address & ">") AndAlso m.Contains(text)).ToArray()
-    End Function
-
     <Fact>
     Public Sub EmailSendsTheMessageToEachPickedReporterFromTheSender()
         Dim admin As New Browser("admin", "admin")
@@ -20,7 +16,7 @@ Public Class AdminMailAndLogTests
         admin.Post("cmdsubmitsend", "ctl00$lbemails", {"mia@localhost", "max@localhost"}, "ctl00$txtmessage", "Meeting at noon")
         Assert.Equal("The message is sent.", admin.Text("ctl00_message"))
         For Each address As String In {"mia@localhost", "max@localhost"}
-            Dim mail As String = Assert.Single(MailsTo(address, "Meeting at noon"))
+            Dim mail As String = Assert.Single(Browser.MailsTo(address, "Meeting at noon"))
             Assert.Contains("From: <admin@localhost>", mail)
             Assert.Contains("Subject: News", mail)
         Next
@@ -36,7 +32,7 @@ Public Class AdminMailAndLogTests
         Assert.Contains("value=""admin@localhost""", lou.Html)
         Assert.DoesNotContain("liz@localhost", lou.Html)
         lou.Post("cmdsubmitsend", "ctl00$lbemails", {"admin@localhost"}, "ctl00$txtmessage", "Question from Lou")
-        Assert.Contains("From: <lou@localhost>", Assert.Single(MailsTo("admin@localhost", "Question from Lou")))
+        Assert.Contains("From: <lou@localhost>", Assert.Single(Browser.MailsTo("admin@localhost", "Question from Lou")))
     End Sub
 
     <Fact>

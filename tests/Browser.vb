@@ -16,6 +16,8 @@ Public Class Browser
 
     Public Property Html As String
     Public Property Url As Uri
+    ''' <summary>Where the last request was first redirected, or Nothing.</summary>
+    Public Property Location As String
 
     Public Sub New(Optional ByVal username As String = Nothing, Optional ByVal password As String = Nothing)
         Dim handler As New HttpClientHandler With {.CookieContainer = New CookieContainer(), .AllowAutoRedirect = False}
@@ -27,9 +29,6 @@ Public Class Browser
         [Get]("Default.aspx?mode=login")
         Return Post("cmdsubmit", "ctl00$txtusername", username, "ctl00$txtpassword", password)
     End Function
-
-    ''' <summary>Where the request was first redirected, or Nothing.</summary>
-    Public Property Location As String
 
     Public Function [Get](ByVal path As String) As String
         Return Send(New HttpRequestMessage(HttpMethod.Get, path))
@@ -94,8 +93,7 @@ Public Class Browser
                 If item IsNot Nothing Then values.Add(New KeyValuePair(Of String, String)(name, CStr(item)))
             Next
         Next
-        Dim buttonName As String = Regex.Match(Html, "name=""([^""]*\$" & button & ")""").Groups(1).Value
-        values.Add(New KeyValuePair(Of String, String)(buttonName, "x"))
+        values.Add(New KeyValuePair(Of String, String)(ButtonName(button), "x"))
         Return Send(New HttpRequestMessage(HttpMethod.Post, FormAction()) With {.Content = New FormUrlEncodedContent(values)})
     End Function
 
@@ -108,8 +106,12 @@ Public Class Browser
         Dim file As New ByteArrayContent(content)
         file.Headers.ContentType = New Headers.MediaTypeHeaderValue(contentType)
         form.Add(file, field, fileName)
-        form.Add(New StringContent("x"), Regex.Match(Html, "name=""([^""]*\$" & button & ")""").Groups(1).Value)
+        form.Add(New StringContent("x"), ButtonName(button))
         Return Send(New HttpRequestMessage(HttpMethod.Post, FormAction()) With {.Content = form})
+    End Function
+
+    Private Function ButtonName(ByVal id As String) As String
+        Return Regex.Match(Html, "name=""([^""]*\$" & id & ")""").Groups(1).Value
     End Function
 
     Private Function FormAction() As String
@@ -132,13 +134,14 @@ Public Class Browser
         Return FormValues().Find(Function(v) v.Key = name).Value
     End Function
 
-    Public Shared Function Attribute(ByVal tag As String, ByVal name As String) As String
+    Private Shared Function Attribute(ByVal tag As String, ByVal name As String) As String
         Dim found As Match = Regex.Match(tag, "\s" & name & "=""([^""]*)""")
         Return If(found.Success, WebUtility.HtmlDecode(found.Groups(1).Value), Nothing)
     End Function
 
-    ''' <summary>What the local SMTP server has received so far.</summary>
-    Public Shared Function Mails() As String
-        Return File.ReadAllText(Environment.GetEnvironmentVariable("NEWS_SMTP_LOG"))
+    ''' <summary>The mails to this address holding this text that the local SMTP server has received.</summary>
+    Public Shared Function MailsTo(ByVal address As String, ByVal text As String) As String()
+        Dim received As String = File.ReadAllText(Environment.GetEnvironmentVariable("NEWS_SMTP_LOG"))
+        Return received.Split("MESSAGE FOLLOWS").Where(Function(m) m.Contains("To: <" & address & ">") AndAlso m.Contains(text)).ToArray()
     End Function
 End Class

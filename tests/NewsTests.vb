@@ -93,9 +93,8 @@ Public Class NewsTests
         admin.Get("Default.aspx?mode=setup")
         admin.Post("cmdsubmit", "ctl00$chknotifyeditors", Nothing, "ctl00$chknotifyadministrators", Nothing)
 
-        Dim mails() As String = Browser.Mails().Split("MESSAGE FOLLOWS").Where(Function(m) m.Contains("Notified item")).ToArray()
         For Each address As String In {"nora@localhost", "adam@localhost", "admin@localhost"}
-            Assert.Single(mails, Function(m) m.Contains("To: <" & address & ">"))
+            Assert.Single(Browser.MailsTo(address, "Notified item"))
         Next
     End Sub
 

@@ -92,7 +92,7 @@ Public Class PublicTests
         reader.Get("DetailsNews.net.aspx?z=" & zone & "&n=" & item)
         reader.Post("cmdsubmit", "mail$txtname", "Alice", "mail$txtemail", "friend@localhost")
         Assert.Equal("The news is sent to your friend.", reader.Text("mail_message"))
-        Dim mail As String = Browser.Mails().Split("MESSAGE FOLLOWS").Last(Function(m) m.Contains("To: <friend@localhost>"))
+        Dim mail As String = Assert.Single(Browser.MailsTo("friend@localhost", "Mailed item"))
         Assert.Contains("From: <news@localhost>", mail)
         Assert.Contains("Alice", mail)
         Assert.Contains("<a href=""http://localhost:8080/DetailsNews.NET.aspx?z=" & zone & "&n=" & item & """>", mail)
