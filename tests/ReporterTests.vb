@@ -51,7 +51,7 @@ Public Class ReporterTests
     Public Sub AReporterEditsAndSeesOnlyTheirOwnProfile()
         Dim admin As New Browser("admin", "admin")
         Dim other As String = AddReporter(admin, "otto", "Reporter")
-        Dim id As String = AddReporter(admin, "rita", "Reporter")
+        Dim id As String = AddReporter(admin, "rita", "Reporter", ZoneTests.AddZone(admin, "Rita zone"))
         Dim rita As New Browser("rita", "ritapw")
 
         rita.Get("Default.aspx?mode=reporter&id=" & id)
@@ -69,5 +69,9 @@ Public Class ReporterTests
         Assert.Equal("/Default.aspx?mode=login", rita.Location)
         rita.Get("Default.aspx?mode=editzone")
         Assert.Equal("/Default.aspx?mode=login", rita.Location)
+        rita.Get("Default.aspx?mode=zones")
+        Assert.Contains("<td>Rita zone</td>", rita.Html)
+        Assert.DoesNotContain("mode=editzone&amp;id=", rita.Html)
+        Assert.DoesNotContain("chkdelete", rita.Html)
     End Sub
 End Class
