@@ -7,6 +7,11 @@ Public Class NewsTests
     Friend Shared Function AddNews(ByVal browser As Browser, ByVal name As String, ByVal zones() As String, ParamArray changes() As Object) As String
         browser.Get("Default.aspx?mode=editnews")
         browser.Post("cmdsubmitsave", New Object() {"ctl00$txtname", name, "ctl00$lbzones", zones, "ctl00$ddleyear", CStr(Today.Year + 1)}.Concat(changes).ToArray())
+        Return NewsId(browser, name)
+    End Function
+
+    ''' <summary>The id of the named item, from the first page of the news list.</summary>
+    Private Shared Function NewsId(ByVal browser As Browser, ByVal name As String) As String
         browser.Get("Default.aspx?mode=news")
         Return Regex.Match(browser.Html, "editnews&amp;id=(\d+)"">" & Regex.Escape(name) & "<").Groups(1).Value
     End Function
@@ -21,9 +26,8 @@ Public Class NewsTests
                    "ctl00$ddlsday", "3", "ctl00$ddlsmonth", "11", "ctl00$ddlsyear", CStr(Today.Year + 1), "ctl00$ddleday", "20", "ctl00$ddlemonth", "1", "ctl00$ddleyear", CStr(Today.Year + 2),
                    "ctl00$lbzones", {front, sport})
         Assert.Equal("The news item is saved.", admin.Text("ctl00_message"))
-        admin.Get("Default.aspx?mode=news")
+        Dim id As String = NewsId(admin, "Harbour opens")
         Assert.Contains("Harbour opens</a></td><td>03/11/" & (Today.Year + 1) & "</td><td>20/01/" & (Today.Year + 2) & "</td>", admin.Html)
-        Dim id As String = Regex.Match(admin.Html, "editnews&amp;id=(\d+)"">Harbour opens<").Groups(1).Value
 
         admin.Get("Default.aspx?mode=editnews&id=" & id)
         Assert.Equal("<p>The <b>new</b> harbour</p>", admin.Value("ctl00$txtsummary"))

@@ -6,6 +6,11 @@ Public Class ZoneTests
     Friend Shared Function AddZone(ByVal admin As Browser, ByVal name As String, Optional ByVal newsNumber As String = "5", Optional ByVal rss As Boolean = True) As String
         admin.Get("Default.aspx?mode=editzone")
         admin.Post("cmdsubmitsave", "ctl00$txtname", name, "ctl00$txtnewsnumber", newsNumber, "ctl00$chkrssenabled", If(rss, "on", Nothing))
+        Return ZoneId(admin, name)
+    End Function
+
+    ''' <summary>The id of the named zone, from the zones list.</summary>
+    Friend Shared Function ZoneId(ByVal admin As Browser, ByVal name As String) As String
         admin.Get("Default.aspx?mode=zones")
         Return Regex.Match(admin.Html, "<td>" & name & "</td>.*?editzone&amp;id=(\d+)", RegexOptions.Singleline).Groups(1).Value
     End Function
@@ -17,8 +22,7 @@ Public Class ZoneTests
         admin.Post("cmdsubmitsave", "ctl00$txtname", "Weather", "ctl00$txtnewsnumber", "4", "ctl00$ddltemplate", "Default.ascx", "ctl00$ddlfontname", "Verdana")
         Assert.Equal("The zone is saved.", admin.Text("ctl00_message"))
 
-        admin.Get("Default.aspx?mode=zones")
-        Dim id As String = Regex.Match(admin.Html, "<td>Weather</td>.*?editzone&amp;id=(\d+)", RegexOptions.Singleline).Groups(1).Value
+        Dim id As String = ZoneId(admin, "Weather")
         admin.Get("Default.aspx?mode=editzone&id=" & id)
         Assert.Equal("4", admin.Value("ctl00$txtnewsnumber"))
         Assert.Equal("Verdana", admin.Value("ctl00$ddlfontname"))
