@@ -41,6 +41,8 @@ database() { # [fresh]
   fi
 }
 
+empty_log() { echo '<messages></messages>' > "$SITE/Logs/Log.xml.resources"; }
+
 build() {
   dotnet build "$SITE/News.vbproj" -nologo -v q -clp:ErrorsOnly
 }
@@ -51,7 +53,7 @@ start() { # [fresh]
   install
   database "${1:-}"
   build
-  [ "${1:-}" = fresh ] && echo '<messages></messages>' > "$SITE/Logs/Log.xml.resources"
+  [ "${1:-}" = fresh ] && empty_log
   python3 -u -W ignore -m smtpd -n -c DebuggingServer 127.0.0.1:25 > "$RUN/smtp.log" 2>&1 &
   echo $! > "$RUN/smtp.pid"
   fastcgi-mono-server4 /applications=/:"$SITE" /socket=tcp:127.0.0.1:9000 > "$RUN/fastcgi.log" 2>&1 &
@@ -103,7 +105,7 @@ case "${1:-}" in
   start) start ;;
   stop) stop ;;
   test)
-    trap stop EXIT
+    trap 'stop; empty_log' EXIT
     start fresh
     NEWS_SMTP_LOG=$RUN/smtp.log dotnet test "$ROOT/tests/NewsTests.vbproj" -nologo
     ;;
