@@ -82,6 +82,9 @@ Public Class NewsTests
         edna.Post("cmdsubmitupdate", "ctl00$ddlisactive", "True")
         Assert.Equal("The news item is updated.", edna.Text("ctl00_message"))
 
+        ' The page Ron opened before the item went live no longer deletes it.
+        ron.Post("cmdsubmitdelete")
+        Assert.Matches("Ron's scoop</a></td><td>[^<]*</td><td>[^<]*</td><td>True<", ron.Html)
         ron.Get("Default.aspx?mode=editnews&id=" & id)
         Assert.Equal("/Default.aspx?mode=news", ron.Location)
     End Sub

@@ -83,7 +83,6 @@ Public Class EditNews
 	End Sub
 
     Sub Page_Load(Sender As Object, E As EventArgs) Handles MyBase.Load
-		If Not Page.IsPostBack Then
 		If IsNumeric(Request.Params("id")) Then
 		Dim NewsId as Integer = CInt(Request.Params("id"))
 			
@@ -91,9 +90,10 @@ Public Class EditNews
 		Dim currentNews As New News(NewsId)
 		
 		If (Context.User.IsInRole("1") And Not Context.User.IsInRole("2") And currentNews.ReporterId <> CDbl(Context.User.Identity.Name)) Or (Context.User.IsInRole("1") And Not Context.User.IsInRole("2") And currentNews.ReporterId = CDbl(Context.User.Identity.Name) And currentNews.IsActive) Then
-			Response.Redirect("Default.aspx?mode=news", False)
+			Response.Redirect("Default.aspx?mode=news", True)
 		End If
 		
+		If Not Page.IsPostBack Then
 		Dim currentreporter As Reporter
 		If currentNews.ReporterId = CDbl(Context.User.Identity.Name) Then
 			currentreporter = Context.Items("Reporter")
@@ -190,7 +190,8 @@ Public Class EditNews
 				End If
 			Next
 		Next
-		Else
+		End If
+		ElseIf Not Page.IsPostBack Then
 			'Fill DropDownLists
 			ddlsday.DataSource = GetDays()
 			ddlsday.SelectedValue = Day(Now())
@@ -234,7 +235,6 @@ Public Class EditNews
 		lbZones.DataTextfield = "Name"
 		lbZones.DataValuefield = "Id"
 		lbZones.DataBind()
-		End If
 		End If
 		
     End Sub
