@@ -66,8 +66,6 @@ Public Class EditReporter
                 txtname.text = currentReporter.Name
                 txtemail.text = currentReporter.Email
                 txtusername.text = currentReporter.Username
-                txtpassword.text = currentReporter.Password
-                txtpassword.Attributes("value") = currentReporter.Password
                 txtsignature.text = currentReporter.Signature
                 txtphone.text = currentReporter.Phone
                 txtaddress.text = currentReporter.Address
@@ -136,7 +134,7 @@ Public Class EditReporter
 
             Try
                 currentReporter.DeleteReporterZones(reporterid)
-                currentReporter.UpdateReporter(txtname.Text,txtemail.Text,txtusername.Text,txtpassword.Text,ddlstatus.SelectedItem.Value,txtsignature.Text,txtphone.Text,txtaddress.Text,ddllanguages.SelectedItem.Value,reporterid)
+                currentReporter.UpdateReporter(txtname.Text,txtemail.Text,txtusername.Text,If(txtpassword.Text = "", New Reporter(reporterid).Password, txtpassword.Text),ddlstatus.SelectedItem.Value,txtsignature.Text,txtphone.Text,txtaddress.Text,ddllanguages.SelectedItem.Value,reporterid)
 
                 Dim item As ListItem
                 For Each item In lbreporterzones.Items

@@ -1,7 +1,9 @@
 <%@ Control Inherits="News.EditReporter" %>
 <script type="text/javascript">
 function Check() {
-  var ids = ['<%= txtname.ClientID %>', '<%= txtemail.ClientID %>', '<%= txtusername.ClientID %>', '<%= txtpassword.ClientID %>'];
+  var ids = ['<%= txtname.ClientID %>', '<%= txtemail.ClientID %>', '<%= txtusername.ClientID %>'];
+  // An update keeps the stored password when the box is left empty.
+  if (document.getElementById('<%= cmdsubmitsave.ClientID %>')) ids.push('<%= txtpassword.ClientID %>');
   for (var i = 0; i < ids.length; i++) {
     var box = document.getElementById(ids[i]);
     if (!box.disabled && box.value == '') { alert('<%= Resources.GetString("txteditreporterrequired") %>'); return false; }
