@@ -106,7 +106,7 @@ Public Class NewsTests
     End Sub
 
     <Fact>
-    Public Sub UploadSavesAGifAsAThumbnailAndRefusesText()
+    Public Sub UploadSavesGifAndJpegThumbnailsAndRefusesText()
         Dim admin As New Browser("admin", "admin")
         admin.Get("Default.aspx?mode=upload")
         Dim gif() As Byte = Convert.FromBase64String("R0lGODlhAQABAIAAAAAAAP///yH5BAEAAAAALAAAAAABAAEAAAIBRAA7")
@@ -115,8 +115,12 @@ Public Class NewsTests
         Assert.Equal(gif, New Browser().Bytes("Images/Thumbnail/sea_view_.gif"))
 
         admin.Get("Default.aspx?mode=upload")
+        admin.PostFile("cmdsubmitsave", "ctl00$file", "harbour.jpg", "image/jpeg", {255, 216, 255, 217})
+        Assert.Contains("opener.getfile('harbour.jpg')", admin.Html)
+
+        admin.Get("Default.aspx?mode=upload")
         admin.PostFile("cmdsubmitsave", "ctl00$file", "notes.txt", "text/plain", {65, 66})
-        Assert.Equal("Only GIF, BMP and progressive JPEG images can be uploaded.", admin.Text("ctl00_message"))
+        Assert.Equal("Only GIF, BMP and JPEG images can be uploaded.", admin.Text("ctl00_message"))
         Assert.DoesNotContain("getfile", admin.Html)
     End Sub
 End Class

@@ -18,7 +18,7 @@ Public Class Upload
         If Page.IsValid AndAlso Context.User.IsInRole("1") Then
 
             ' Image Types
-            If file.PostedFile.ContentType <> "image/pjpeg" And file.PostedFile.ContentType <> "image/gif" And file.PostedFile.ContentType <> "image/bmp" Then
+            If (file.PostedFile.ContentType <> "image/pjpeg" And file.PostedFile.ContentType <> "image/jpeg" And file.PostedFile.ContentType <> "image/gif" And file.PostedFile.ContentType <> "image/bmp") Or Array.IndexOf(New String() {".jpg", ".jpeg", ".gif", ".bmp"}, System.IO.Path.GetExtension(StripBadTags(file.PostedFile.FileName))) < 0 Then
                 message.Text = Resources.GetString("txtuploadmessageerror")
             Else
                 Dim Script As String
