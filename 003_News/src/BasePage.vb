@@ -25,7 +25,7 @@ Public Class BasePage
         MyBase.OnInit(e)
 
         'Security 
-        ViewStateUserKey = Guid.NewGuid.ToString()
+        ViewStateUserKey = User.Identity.Name
 
     End Sub
 
