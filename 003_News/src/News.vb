@@ -149,6 +149,7 @@ Public Class News
         ' GetNewsById must return two result sets: the item row first, then its zone rows. If the
         ' first set is empty the fields keep their defaults, but the zone set is still read.
         Dim dr As IDataReader = DataProvider.Instance().GetNewsById(Id)
+        Try
         If dr.Read() Then
             PopulateNewsFromIDataReader(dr)
         End If
@@ -158,9 +159,11 @@ Public Class News
             _newszones.Add(PopulateNewsZonesFromIDataReader(dr))
         End While
 
+        Finally
         If Not dr Is Nothing Then
             dr.Close()
         End If
+        End Try
     End Sub
 
     ''' <summary>

@@ -41,6 +41,7 @@ Public Class NewsCollection
 	Public Sub New(ByVal PageIndex As Integer, ByVal PageSize As Integer)
 		
 		Dim dr As IDataReader = DataProvider.Instance().GetAllNews(PageIndex, PageSize)
+		Try
 		If dr.Read Then
 			_total = CType(dr("total"),Integer)
 		End If
@@ -51,9 +52,11 @@ Public Class NewsCollection
 			Me.Add(PopulateNewsFromIDataReader(dr))
 		Loop
 
+		Finally
 		If Not (dr Is nothing) Then
 			dr.Close()
 		End If
+		End Try
 
 	End Sub
 

@@ -121,6 +121,7 @@ Public Class Zone
 		_zonenews = New NewsCollection()
        	
 		Dim dr As IDataReader = DataProvider.Instance().GetZoneById(id)
+		Try
         If dr.Read Then
 			_Id = Convert.ToInt32( dr("id") )
 			_Name = Convert.ToString( dr("name") )
@@ -132,9 +133,11 @@ Public Class Zone
 			_FontColor = Convert.ToString( dr("fontcolor") )
 			_RssEnabled = Convert.ToBoolean( dr("rssenabled") )
         End If
+		Finally
         If Not (dr Is nothing) Then
             dr.Close()
         End If
+		End Try
 
     End Sub
 	
@@ -142,6 +145,7 @@ Public Class Zone
 		_zonenews = New NewsCollection()
        	
 		Dim dr As IDataReader = DataProvider.Instance().GetZoneById(id,True)
+		Try
         If dr.Read Then
 			_Id = Convert.ToInt32( dr("id") )
 			_Name = Convert.ToString( dr("name") )
@@ -161,9 +165,11 @@ Public Class Zone
 				_zonenews.Add(PopulateNewsFromIDataReader(dr))
 			Loop
 
+		Finally
         If Not (dr Is nothing) Then
             dr.Close()
         End If
+		End Try
 
     End Sub
 

@@ -20,13 +20,16 @@ Public Class ZoneCollection
 	' Constructor
 	Public Sub New()
 		Dim dr As IDataReader = DataProvider.Instance().GetAllZones()
+		Try
 		Do While dr.Read
 			' add the item to the collection
 			Me.Add(PopulateZonesFromIDataReader(dr))
 		Loop
+		Finally
 		If Not (dr Is nothing) Then
 			dr.Close()
 		End If
+		End Try
 
 	End Sub
 
