@@ -137,11 +137,11 @@ Public MustInherit Class DataProvider
         Dim objProvider As Provider = CType(configuration.Providers(configuration.DefaultProvider), Provider)
 
         'Use Relection to Create an Instance of the provider
-        Dim assemblyname As String = CType(objProvider, Provider).Type
+        Dim typeName As String = CType(objProvider, Provider).Type
         ' The type name must be assembly qualified unless the type is in the calling assembly or
         ' mscorlib. A name that cannot be resolved gives Nothing, and CreateInstance then throws.
         ' The class needs a public parameterless constructor.
-        oProvider = CType(Activator.CreateInstance(Type.GetType(assemblyname, False)), DataProvider)
+        oProvider = CType(Activator.CreateInstance(Type.GetType(typeName, False)), DataProvider)
 
         'Add the Provider to Cache
         DataCache.AddToCache("dataprovider", oProvider)

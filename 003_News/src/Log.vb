@@ -7,7 +7,7 @@ Public Class Log
     Private _description As String
     Private _errorDate As String
 
-#Region " Properites "
+#Region " Properties "
     Public Property ErrorType() As String
         Get
             Return _errorType
@@ -70,7 +70,7 @@ Public Class Log
         Dim attrId As XmlAttribute = xmlDoc.CreateAttribute("id")
         ' A new GUID per entry gives DeleteLog a key to find it by.
         attrId.InnerText = Guid.NewGuid.ToString
-        Dim xmlNode As XmlElement = xmlDoc.Item("messages")
+        Dim messagesNode As XmlElement = xmlDoc.Item("messages")
 
         Dim xmlChildNode As XmlElement = xmlDoc.CreateElement("message")
         Dim xmlErrorType As XmlElement = xmlDoc.CreateElement("error")
@@ -88,7 +88,7 @@ Public Class Log
         xmlChildNode.AppendChild(xmlErrorType)
         xmlChildNode.AppendChild(xmlDescription)
         xmlChildNode.AppendChild(xmlErrorDate)
-        xmlNode.AppendChild(xmlChildNode)
+        messagesNode.AppendChild(xmlChildNode)
 
         xmlDoc.Save(HttpContext.Current.Server.MapPath("Logs/" & filename & ""))
     End Sub

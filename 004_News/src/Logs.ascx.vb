@@ -10,7 +10,7 @@ Public Class Logs
  Protected WithEvents cmdsubmit As Button
 
 
- Public Sub Page_OnInir(ByVal Sender As Object, ByVal E As EventArgs) Handles MyBase.Init
+ Public Sub Page_Init(ByVal Sender As Object, ByVal E As EventArgs) Handles MyBase.Init
 
   If Not Context.User.IsInRole("1") Then
    Response.Redirect("Default.aspx?mode=login", True)

@@ -157,16 +157,16 @@ Public Class EditNews
 			trusers.Visible = false
 		Else
 			Dim ReporterCol As New ReporterCollection
-			Dim flag As Boolean = False
+			Dim reporterFound As Boolean = False
 			Dim reporterIndex As Integer
 			For reporterIndex = 0 to ReporterCol.Count - 1
 				If ReporterCol(reporterIndex).Id = currentNews.ReporterId Then
-					flag = true
+					reporterFound = true
 				End If
 			Next reporterIndex
 			ddlusers.DataSource = ReporterCol
 			ddlusers.DataTextfield = "name"
-			If flag = true Then
+			If reporterFound = true Then
 				ddlusers.SelectedValue = currentNews.ReporterId
 			End If
 			ddlusers.DataValuefield = "Id"
@@ -398,14 +398,14 @@ Public Class EditNews
 	Private Sub NotifyEditors(mailBody as String)
 		If Settings.NotifyEditors = true Then
 	
-			Dim administrators As New ReporterCollection(False)
-			administrators = administrators.GetAllEditors
+			Dim editors As New ReporterCollection(False)
+			editors = editors.GetAllEditors
 			Dim editor As Reporter
 			
 			Dim i As Integer
 			
-			For i = 0 To administrators.Count - 1
-				editor = administrators(i)
+			For i = 0 To editors.Count - 1
+				editor = editors(i)
 				Try
 				
 				Settings.SendMail(editor.Email, Settings.SiteName, Resources.GetString("txteditnewsmailmessage") & mailBody)
@@ -422,15 +422,15 @@ Public Class EditNews
 	
 			Dim administrators As New ReporterCollection(False)
 			administrators = administrators.GetAllAdministrators
-			Dim editor As Reporter
+			Dim administrator As Reporter
 			
 			Dim i As Integer
 			
 			For i = 0 To administrators.Count - 1
-				editor = administrators(i)
+				administrator = administrators(i)
 				Try
 				
-				Settings.SendMail(editor.Email, Settings.SiteName, Resources.GetString("txteditnewsmailmessage") & mailBody)
+				Settings.SendMail(administrator.Email, Settings.SiteName, Resources.GetString("txteditnewsmailmessage") & mailBody)
 
 				Catch exc As Exception
 				'No email configured or error occured

@@ -35,13 +35,13 @@ Public Class Reporters
     Sub DeleteReporters(Sender As Object, E As EventArgs) Handles cmdsubmit.Click
         If Page.IsValid Then
             Dim item As DataGridItem
-            Dim deletebutton As CheckBox
+            Dim chkdelete As CheckBox
             For Each item In dgreporters.Items
-                deletebutton = CType(item.FindControl("chkdelete"),CheckBox)
+                chkdelete = CType(item.FindControl("chkdelete"),CheckBox)
 
-                If deletebutton.Checked = True Then
+                If chkdelete.Checked = True Then
                     Dim currentReporter As Reporter = New Reporter()
-                    currentReporter.DeleteReporter(CInt(deletebutton.ToolTip))
+                    currentReporter.DeleteReporter(CInt(chkdelete.ToolTip))
                 End If
             Next
             Response.Redirect("Default.aspx?mode=reporters", False)

@@ -6,26 +6,26 @@ Public Class Show
         If Not Page.IsPostBack Then
             If IsNumeric(Request.Params("z")) Then
 
-                Dim i, IDx As Integer
+                Dim zoneId, shown As Integer
                 Dim n As News
                 Dim c As NewsCollection
 
-                i = CType(Request.Params("z"), Integer)
-                Dim z As New Zone(i, True)
+                zoneId = CType(Request.Params("z"), Integer)
+                Dim z As New Zone(zoneId, True)
                 c = z.ZoneNews
                 Dim strTable As String
 
                 If c.Count > 0 Then
 
 
-                    IDx = c.Count
-                    If IDx > z.NewsNumber Then IDx = z.NewsNumber
+                    shown = c.Count
+                    If shown > z.NewsNumber Then shown = z.NewsNumber
 
 
-                    Dim a, b As String
+                    Dim headline, readMore As String
 
                     ' Build news.net =====================================================================================
-                    For j As Integer = 0 To IDx - 1
+                    For j As Integer = 0 To shown - 1
 
                         n = c.Item(j)
 
@@ -61,43 +61,43 @@ Public Class Show
                         ' Build link
                         If Len(n.Link) > 0 Or Len(n.Description) > 0 Then
 
-                            a = "<font face=" & z.FontName & " color=" & z.FontColor & " size=" & z.FontSize & _
+                            headline = "<font face=" & z.FontName & " color=" & z.FontColor & " size=" & z.FontSize & _
                             "><a href=" & _
-                            Settings.ApplicationUrl & "/DetailsNews.net.aspx?z=" & i & "&n=" & n.Id & ">" & _
+                            Settings.ApplicationUrl & "/DetailsNews.net.aspx?z=" & zoneId & "&n=" & n.Id & ">" & _
                             n.Thumbnail & _
                             "<u>" & _
                             n.Name & "</u></a></font>" & _
                             n.Source & ""
 
                             ' build readmore
-                            b = "<br><font face=" & z.FontName & " color=" & z.FontColor & " size=" & z.FontSize & _
+                            readMore = "<br><font face=" & z.FontName & " color=" & z.FontColor & " size=" & z.FontSize & _
                             "><a href=" & _
-                            Settings.ApplicationUrl & "/DetailsNews.net.aspx?z=" & i & "&n=" & n.Id & _
+                            Settings.ApplicationUrl & "/DetailsNews.net.aspx?z=" & zoneId & "&n=" & n.Id & _
                             "><u>" & Resources.GetString("txtnewsnetreadmore") & "</u></a></font>"
 
                         Else
 
-                            a = "" & _
+                            headline = "" & _
                             n.Thumbnail & _
                             "<font face=" & z.FontName & " color=" & z.FontColor & " size=" & z.FontSize & _
                             "><u>" & _
                             n.Name & "</u></font>" & _
                             n.Source & ""
 
-                            b = ""
+                            readMore = ""
 
                         End If
 
                         If Request.Params("rm") = "false" Then ' do not show readmore
-                            b = ""
+                            readMore = ""
                         End If
 
                         ' List ===========================================================
                         If Request.Params("sh") = "true" Then
-                            strTable = strTable & "<td valign=""top"" align=""left"" width=""20%"">" & a & "" & n.Summary & "" & b & "</td>"
+                            strTable = strTable & "<td valign=""top"" align=""left"" width=""20%"">" & headline & n.Summary & readMore & "</td>"
                         Else
                             strTable = strTable & " <tr>" & vbCrLf
-                            strTable = strTable & "<td align=""left"" width=""100%"">" & a & "" & n.Summary & "" & b & "</td>"
+                            strTable = strTable & "<td align=""left"" width=""100%"">" & headline & n.Summary & readMore & "</td>"
                             strTable = strTable & " </tr>" & vbCrLf
                         End If
 

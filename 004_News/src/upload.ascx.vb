@@ -18,19 +18,19 @@ Public Class Upload
         If Page.IsValid AndAlso Context.User.IsInRole("1") Then
 
             ' Image Types
-            If (file.PostedFile.ContentType <> "image/pjpeg" And file.PostedFile.ContentType <> "image/jpeg" And file.PostedFile.ContentType <> "image/gif" And file.PostedFile.ContentType <> "image/bmp") Or Array.IndexOf(New String() {".jpg", ".jpeg", ".gif", ".bmp"}, System.IO.Path.GetExtension(StripBadTags(file.PostedFile.FileName))) < 0 Then
+            If (file.PostedFile.ContentType <> "image/pjpeg" And file.PostedFile.ContentType <> "image/jpeg" And file.PostedFile.ContentType <> "image/gif" And file.PostedFile.ContentType <> "image/bmp") Or Array.IndexOf(New String() {".jpg", ".jpeg", ".gif", ".bmp"}, System.IO.Path.GetExtension(StripBadCharacters(file.PostedFile.FileName))) < 0 Then
                 message.Text = Resources.GetString("txtuploadmessageerror")
             Else
                 Dim Script As String
-                Script = "<script language=""JavaScript"">opener.getfile('" & StripBadTags(file.PostedFile.FileName) & "');self.close();</script>"
-                file.PostedFile.SaveAs(Server.MapPath("images/thumbnail/") & StripBadTags(file.PostedFile.FileName))
+                Script = "<script language=""JavaScript"">opener.getfile('" & StripBadCharacters(file.PostedFile.FileName) & "');self.close();</script>"
+                file.PostedFile.SaveAs(Server.MapPath("images/thumbnail/") & StripBadCharacters(file.PostedFile.FileName))
                 Page.RegisterClientScriptBlock("script", Script)
             End If
         End If
 
     End Sub
 
-    Private Function StripBadTags(ByVal strFileName As String) As String
+    Private Function StripBadCharacters(ByVal strFileName As String) As String
         Dim fix As String
 
 
@@ -85,7 +85,7 @@ Public Class Upload
         fix = Replace(fix, "Ł", "_")
         fix = Replace(fix, "ł", "_")
 
-        StripBadTags = fix
+        StripBadCharacters = fix
     End Function
 
 End Class
