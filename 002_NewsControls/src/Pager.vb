@@ -26,7 +26,7 @@ Public Class Pager
         ' With zero items pageCount stays 0, and no links are written.
         If total > 0 Then
             ' The division is floating-point, so a partial page rounds up: 26 items give 2 pages.
-            pageCount = CInt(Math.Ceiling((total / 25)))
+            pageCount = CInt(Math.Ceiling(total / 25))
 
         End If
 

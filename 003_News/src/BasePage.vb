@@ -33,8 +33,7 @@ Public Class BasePage
     Public Function LoadModule(ByVal strpath As String) As UserControl
         ' The path is a virtual path to a user control file. Any other control type fails the
         ' cast.
-        Dim Control As UserControl = CType(Me.LoadControl(strpath), UserControl)
-        Return Control
+        Return CType(Me.LoadControl(strpath), UserControl)
     End Function
 
     ' AddModule

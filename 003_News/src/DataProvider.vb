@@ -12,7 +12,6 @@ Imports System.Reflection
 ''' other attribute is kept in Attributes.
 ''' </summary>
 Public Class Provider
-    Inherits Object
     '********************************************************************************************
     ' Declarations
     '
@@ -137,7 +136,7 @@ Public MustInherit Class DataProvider
         Dim objProvider As Provider = CType(configuration.Providers(configuration.DefaultProvider), Provider)
 
         'Use Relection to Create an Instance of the provider
-        Dim typeName As String = CType(objProvider, Provider).Type
+        Dim typeName As String = objProvider.Type
         ' The type name must be assembly qualified unless the type is in the calling assembly or
         ' mscorlib. A name that cannot be resolved gives Nothing, and CreateInstance then throws.
         ' The class needs a public parameterless constructor.

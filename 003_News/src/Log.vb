@@ -50,7 +50,7 @@ Public Class Log
         ' The relative path resolves against the current request's folder, so pages in other
         ' folders read a different Logs directory. Only the first table is returned, and Nothing
         ' when the file has none.
-        xmlDoc.DataSet.ReadXml(HttpContext.Current.Server.MapPath("Logs/" & filename & ""))
+        xmlDoc.DataSet.ReadXml(HttpContext.Current.Server.MapPath("Logs/" & filename))
 
         If xmlDoc.DataSet.Tables.Count < 1 Then
             Return Nothing
@@ -65,7 +65,7 @@ Public Class Log
 
         ' The file must already exist and have a "messages" root element, or appending the entry
         ' fails.
-        xmlDoc.Load(HttpContext.Current.Server.MapPath("Logs/" & filename & ""))
+        xmlDoc.Load(HttpContext.Current.Server.MapPath("Logs/" & filename))
 
         Dim attrId As XmlAttribute = xmlDoc.CreateAttribute("id")
         ' A new GUID per entry gives DeleteLog a key to find it by.
@@ -90,7 +90,7 @@ Public Class Log
         xmlChildNode.AppendChild(xmlErrorDate)
         messagesNode.AppendChild(xmlChildNode)
 
-        xmlDoc.Save(HttpContext.Current.Server.MapPath("Logs/" & filename & ""))
+        xmlDoc.Save(HttpContext.Current.Server.MapPath("Logs/" & filename))
     End Sub
 
     'Deletes a log

@@ -17,8 +17,7 @@ Public Class NewsCollection
     Public Readonly Property Item(ByVal index As Integer) As News
         Get
 
-            Dim objNews As News = CType(List(index), News)
-            Return (objNews)
+            Return CType(List(index), News)
         End Get
     End Property
 	

@@ -13,8 +13,7 @@ Public Class ReporterCollection
         Public Readonly Property Item(ByVal index As Integer) As Reporter
             Get
 
-                Dim objReporters As Reporter = CType(List(index), Reporter)
-                Return (objReporters)
+                Return CType(List(index), Reporter)
             End Get
         End Property
 
@@ -310,9 +309,7 @@ End Class
 	
 	Public Function LoginReporter(ByVal Username As String, ByVal Password As String) As Integer
 
-        Dim ReporterId As Integer = DataProvider.Instance().LoginReporter(Username, Password)
-       
-		return ReporterId
+        Return DataProvider.Instance().LoginReporter(Username, Password)
 
     End Function
 

@@ -12,8 +12,7 @@ Public Class ZoneCollection
         Public Readonly Property Item(ByVal index As Integer) As Zone
             Get
 
-                Dim objZones As Zone = CType(List(index), Zone)
-                Return (objZones)
+                Return CType(List(index), Zone)
             End Get
         End Property
 
@@ -59,7 +58,7 @@ Public Class ZoneCollection
 		objZone.FontName = Convert.ToString( dr("fontname") )
 		objZone.FontSize = Convert.ToInt32( dr("fontsize") )
 		objZone.FontColor = Convert.ToString( dr("fontcolor") )
-		objZone.RssEnabled = CBool(Convert.ToString( dr("rssenabled") ))
+		objZone.RssEnabled = Convert.ToBoolean( dr("rssenabled") )
 
 		return objZone
 

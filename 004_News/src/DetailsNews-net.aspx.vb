@@ -7,9 +7,7 @@ Public Class DetailsNews
         If IsNumeric(Request.Params("z")) And IsNumeric(Request.Params("n")) Then
 
             Dim Z As New Zone(CType(Request.Params("z"), Integer))
-            Dim Template As System.Web.UI.UserControl
-            Template = LoadControl("~/Template/" & Z.Template)
-            Me.Template.Controls.Add(Template)
+            Template.Controls.Add(LoadControl("~/Template/" & Z.Template))
 
         End If
 

@@ -60,7 +60,7 @@ Public Class EditReporter
                 If Request.Params("id") = Context.User.Identity.Name Then
                     currentReporter = CType(Context.Items("Reporter"), Reporter)
                 Else
-                    currentReporter = New Reporter(CInt(Request.Params("id")))
+                    currentReporter = New Reporter(reporterid)
                 End If
 
                 txtname.text = currentReporter.Name

@@ -50,7 +50,7 @@ Public Class Header
    If Not Context.User.IsInRole("3") Then
     hypnews.Text = Resources.GetString("hypheadermynews")
     hypreporters.Text = Resources.GetString("hypheadermyprofile")
-    hypreporters.NavigateUrl = "~/Default.aspx?mode=reporter&id=" & reporterid & ""
+    hypreporters.NavigateUrl = "~/Default.aspx?mode=reporter&id=" & reporterid
     hypemail.Text = Resources.GetString("hypheaderemailadmins")
     hypaddzone.Visible = False
     hypaddreporter.Visible = False

@@ -11,8 +11,7 @@ Public Class Rss
                 i = CType(Request.Params("z"), Integer)
                 z = New Zone(i, True)
                 If z.RssEnabled = True Then
-                    Dim n As NewsCollection = z.ZoneNews
-                    rrss.DataSource = n
+                    rrss.DataSource = z.ZoneNews
                     rrss.DataBind()
                 End If
             End If

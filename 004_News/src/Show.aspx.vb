@@ -67,7 +67,7 @@ Public Class Show
                             n.Thumbnail & _
                             "<u>" & _
                             n.Name & "</u></a></font>" & _
-                            n.Source & ""
+                            n.Source
 
                             ' build readmore
                             readMore = "<br><font face=" & z.FontName & " color=" & z.FontColor & " size=" & z.FontSize & _
@@ -77,12 +77,11 @@ Public Class Show
 
                         Else
 
-                            headline = "" & _
-                            n.Thumbnail & _
+                            headline = n.Thumbnail & _
                             "<font face=" & z.FontName & " color=" & z.FontColor & " size=" & z.FontSize & _
                             "><u>" & _
                             n.Name & "</u></font>" & _
-                            n.Source & ""
+                            n.Source
 
                             readMore = ""
 
@@ -112,7 +111,7 @@ Public Class Show
                     strTable = Replace(strTable, "\", "\\")
                     strTable = Replace(strTable, "/", "\/")
                     strTable = Replace(strTable, vbCrLf, "\n")
-                    strTable = Replace(strTable, Chr(34), "\" & Chr(34))
+                    strTable = Replace(strTable, ControlChars.Quote, "\" & ControlChars.Quote)
                     strTable = Replace(strTable, Chr(39), "\" & Chr(39))
 
                     strTable = "document.write('" & strTable & "');"
