@@ -7,7 +7,7 @@
 set -euo pipefail
 cd "$(dirname "$0")"
 ROOT=$PWD
-SITE=$ROOT/004_News/src
+SITE=$ROOT/News.Web
 RUN=$ROOT/.run
 ADDRESS=http://localhost:8080/Default.aspx
 
@@ -37,7 +37,7 @@ database() { # [fresh]
   if ! mariadb -e 'USE news' >/dev/null 2>&1; then
     mariadb -e "CREATE DATABASE news; CREATE USER IF NOT EXISTS news@'127.0.0.1' IDENTIFIED BY 'news';
       GRANT ALL ON news.* TO news@'127.0.0.1'"
-    mariadb news < 005_NewsData/src/Schema.sql
+    mariadb news < News.Data/Schema.sql
   fi
 }
 
